@@ -139,6 +139,16 @@ Partial Public Class Ribbon1
     Private Sub Ribbon1_Load(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonUIEventArgs) Handles MyBase.Load
     End Sub
 
+    Private Sub Button1_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs)
+        Try
+            ResetSt()
+            InCntl()
+            CalBrick()
+        Catch ex As Exception
+            System.Windows.Forms.MessageBox.Show("予期しないエラーが発生しました。[" & ex.Message & "]")
+        End Try
+    End Sub
+
     Private Sub Button2_Click(sender As Object, e As Microsoft.Office.Tools.Ribbon.RibbonControlEventArgs) Handles Button2.Click
         Try
             ResetSt()
@@ -171,6 +181,42 @@ Partial Public Class Ribbon1
             XNow(i) = 130.0
             YNow(i) = 133 - (i - 2) * 14
 
+        Next
+    End Sub
+
+    Private Sub ResetSt()
+        ' Empties the input checks (columns 14 and 15, rows 7 to 11) and the results (columns 13
+        ' to 15, rows 17 to 21), turns their fonts and the inputs' back to black, keeps the inputs,
+        ' and puts the bricks back at their start. Sheet1 gets the bricks on the first reset.
+        Dim i, j As Integer
+        Dim O As Excel.Worksheet
+
+        Call IniSet()
+        With Globals.Sheet1
+            .Select()
+            O = Globals.ThisWorkbook.Application.ActiveSheet
+        End With
+
+        For i = 7 To 11
+            For j = 13 To 15
+                If j <> 13 Then O.Cells(i, j).Value = Nothing
+                O.Cells(i, j).Font.Color = RGB(0, 0, 0)
+                O.Cells(i + 10, j).Value = Nothing
+                O.Cells(i + 10, j).Font.Color = RGB(0, 0, 0)
+            Next
+        Next
+
+        For i = 2 To 6
+            If PictBrick(i) Is Nothing Then
+                ' A brick is 100 by 50 units, 28 mm by 14 mm.
+                PictBrick(i) = O.Shapes.AddShape(Microsoft.Office.Core.MsoAutoShapeType.msoShapeRectangle,
+                    0, 0, 100 / Scale / CDbl(Dtpp), 50 / Scale / CDbl(Dtpp))
+            End If
+            With PictBrick(i)
+                .Rotation = 0.0
+                .Left = XNow(i) / CDbl(Dtpp)
+                .Top = YNow(i) / CDbl(Dtpp)
+            End With
         Next
     End Sub
 
@@ -243,8 +289,8 @@ Partial Public Class Ribbon1
                 .Rotation = 0.0 '回転無し
                 ' Worked example: Xg = 25 gives 7 mm, so Left = 39.9 / 0.3527777 ≈ 113.1 pt. Yg =
                 ' 100 gives Top = 70 mm ≈ 198.4 pt.
-                .Left = ((32.9 + Xg(l) / Scale) / Microsoft.VisualBasic.CDbl(Dtpp))
-                .Top = (((98 - Yg(l) / Scale) / Microsoft.VisualBasic.CDbl(Dtpp)))
+                .Left = ((32.9 + Xg(l) / Scale) / CDbl(Dtpp))
+                .Top = (((98 - Yg(l) / Scale) / CDbl(Dtpp)))
             End With
 
             For i = 1 To 2 'もう一度更新
@@ -335,8 +381,8 @@ Partial Public Class Ribbon1
                 .Rotation = 90
                 ' Adds 160 units before scaling, which places the brick to the right of the one
                 ' below.
-                .Left = ((32.9 + Xg(NowB - 1) + 160.0) / Scale) / Microsoft.VisualBasic.CDbl(Dtpp)
-                .Top = ((98 - Yg(NowB)) / Scale + 6 * BlockH) / Microsoft.VisualBasic.CDbl(Dtpp)
+                .Left = ((32.9 + Xg(NowB - 1) + 160.0) / Scale) / CDbl(Dtpp)
+                .Top = ((98 - Yg(NowB)) / Scale + 6 * BlockH) / CDbl(Dtpp)
             End With
 
             Call Sleep(1)
@@ -353,7 +399,7 @@ Partial Public Class Ribbon1
                 End If
 
                 With PictBrick(n)
-                    .Top = ((98 - Yg(NowB)) / Scale + ((m) + 4) * BlockH) / Microsoft.VisualBasic.CDbl(Dtpp)
+                    .Top = ((98 - Yg(NowB)) / Scale + ((m) + 4) * BlockH) / CDbl(Dtpp)
                 End With
 
             Next
@@ -364,7 +410,7 @@ Partial Public Class Ribbon1
 
             For k = 2 To NowB '一つブロックおきに移動する
                 With PictBrick(n)
-                    .Top = ((98 - Yg(NowB)) / Scale + (k + 4) * BlockH) / Microsoft.VisualBasic.CDbl(Dtpp)
+                    .Top = ((98 - Yg(NowB)) / Scale + (k + 4) * BlockH) / CDbl(Dtpp)
                 End With
 
             Next
