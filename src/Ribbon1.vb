@@ -210,12 +210,12 @@ Partial Public Class Ribbon1
             If PictBrick(i) Is Nothing Then
                 ' A brick is 100 by 50 units, 28 mm by 14 mm.
                 PictBrick(i) = O.Shapes.AddShape(Microsoft.Office.Core.MsoAutoShapeType.msoShapeRectangle,
-                    0, 0, 100 / Scale / CDbl(Dtpp), 50 / Scale / CDbl(Dtpp))
+                    0, 0, 100 / Scale / Dtpp, 50 / Scale / Dtpp)
             End If
             With PictBrick(i)
                 .Rotation = 0.0
-                .Left = XNow(i) / CDbl(Dtpp)
-                .Top = YNow(i) / CDbl(Dtpp)
+                .Left = XNow(i) / Dtpp
+                .Top = YNow(i) / Dtpp
             End With
         Next
     End Sub
@@ -289,8 +289,8 @@ Partial Public Class Ribbon1
                 .Rotation = 0.0 '回転無し
                 ' Worked example: Xg = 25 gives 7 mm, so Left = 39.9 / 0.3527777 ≈ 113.1 pt. Yg =
                 ' 100 gives Top = 70 mm ≈ 198.4 pt.
-                .Left = ((32.9 + Xg(l) / Scale) / CDbl(Dtpp))
-                .Top = (((98 - Yg(l) / Scale) / CDbl(Dtpp)))
+                .Left = (32.9 + Xg(l) / Scale) / Dtpp
+                .Top = (98 - Yg(l) / Scale) / Dtpp
             End With
 
             For i = 1 To 2 'もう一度更新
@@ -315,7 +315,7 @@ Partial Public Class Ribbon1
 
                     ' Sums onto the existing SXg(l), which relies on IniSet having zeroed it. The
                     ' base Xg(1) is left out.
-                    SXg(l) = (SXg(l) + Xg(i))
+                    SXg(l) = SXg(l) + Xg(i)
                 Next
 
                 ' Average of the input offsets up to this level, e.g. 10 and 30 give 20.
@@ -381,8 +381,8 @@ Partial Public Class Ribbon1
                 .Rotation = 90
                 ' Adds 160 units before scaling, which places the brick to the right of the one
                 ' below.
-                .Left = ((32.9 + Xg(NowB - 1) + 160.0) / Scale) / CDbl(Dtpp)
-                .Top = ((98 - Yg(NowB)) / Scale + 6 * BlockH) / CDbl(Dtpp)
+                .Left = (32.9 + Xg(NowB - 1) + 160.0) / Scale / Dtpp
+                .Top = ((98 - Yg(NowB)) / Scale + 6 * BlockH) / Dtpp
             End With
 
             Call Sleep(1)
@@ -399,7 +399,7 @@ Partial Public Class Ribbon1
                 End If
 
                 With PictBrick(n)
-                    .Top = ((98 - Yg(NowB)) / Scale + ((m) + 4) * BlockH) / CDbl(Dtpp)
+                    .Top = ((98 - Yg(NowB)) / Scale + (m + 4) * BlockH) / Dtpp
                 End With
 
             Next
@@ -410,7 +410,7 @@ Partial Public Class Ribbon1
 
             For k = 2 To NowB '一つブロックおきに移動する
                 With PictBrick(n)
-                    .Top = ((98 - Yg(NowB)) / Scale + (k + 4) * BlockH) / CDbl(Dtpp)
+                    .Top = ((98 - Yg(NowB)) / Scale + (k + 4) * BlockH) / Dtpp
                 End With
 
             Next
