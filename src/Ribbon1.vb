@@ -365,7 +365,7 @@ Partial Public Class Ribbon1
     Private Sub Fall(ByVal n As Integer, ByVal NowB As Integer)
         ' Animates a falling brick. A difference up to 100, negative ones included, rotates it
         ' beside the brick below; a larger one drops it unrotated.
-        Dim k, i As Integer
+        Dim k As Integer
         Dim l As Double
         Dim m As Double
         Dim BlockH As Double
@@ -424,7 +424,7 @@ Partial Public Class Ribbon1
     Private Sub Sleep(ByVal t As Integer)
         ' Waits until the Seconds part of the elapsed time reaches t, so Sleep(1) blocks about one
         ' second. DoEvents keeps Excel responsive meanwhile.
-        Dim First, Later1 As Date
+        Dim First As Date
         Dim Later As TimeSpan
 
         First = System.DateTime.Now
